@@ -51,6 +51,7 @@ Module D_Comm
     ''   返値：　なし
     ''  
     ''****************************************************************************************
+    <GrxCAD.Runtime.CommandMethod("DDBAREA")>
     Sub START_Ddbarea()
 
         ' Any error ends the step silently, with no message.

@@ -1,5 +1,3 @@
-Imports GrxCAD.ApplicationServices
-
 ''' <summary>
 ''' DDBAREA as the user runs it: the stand-in host opens the example drawing (layers 0, ZATU, A, B,
 ''' C) and reads the command line; a FormScript plays the user in the dialogs. The data files lie in
@@ -165,7 +163,7 @@ Public Class DdbareaTests
         Assert.Equal({"現在の設定で境界線を作図してもよろしいですか？"}, script.Messages)
         Assert.Equal("Current layer: ZATU|" & drawing & "|", printed)
         Assert.Equal({CStr(type), CStr(close), "2", "2", "0", "4", "12", "ZATU", "C:\data\pts.csv"}, File.ReadAllLines(Path.Combine(unit, "Ddbarea.tmp")))
-        Assert.Equal({2S, 2S}, {Application.GetSystemVariable("OSNAPCOORD"), Application.GetSystemVariable("PLINETYPE")})
+        Assert.Equal({2S, 2S}, {GrxCAD.ApplicationServices.Application.GetSystemVariable("OSNAPCOORD"), GrxCAD.ApplicationServices.Application.GetSystemVariable("PLINETYPE")})
     End Sub
 
     <Theory>

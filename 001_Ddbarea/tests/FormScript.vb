@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Plays the user's part while a command's modal forms are open: from a WinForms timer, each step
 ''' waits until its form is on top, then acts on it. A form that no step expects is closed after a

@@ -20,6 +20,5 @@ namespace Autodesk.AutoCAD.Runtime
 
     public class Exception : System.Exception
     {
-        public Exception(string message) : base(message) { }
     }
 }

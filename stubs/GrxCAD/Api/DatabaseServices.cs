@@ -150,7 +150,7 @@ namespace GrxCAD.DatabaseServices
 
         public IEnumerator<DBDictionaryEntry> GetEnumerator()
         {
-            return Entries.Select(e => new DBDictionaryEntry(e.Key, e.Value)).GetEnumerator();
+            return Entries.Values.Select(id => new DBDictionaryEntry(id)).GetEnumerator();
         }
 
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
@@ -158,8 +158,7 @@ namespace GrxCAD.DatabaseServices
 
     public struct DBDictionaryEntry
     {
-        public DBDictionaryEntry(string key, ObjectId value) { Key = key; Value = value; }
-        public string Key { get; }
+        internal DBDictionaryEntry(ObjectId value) { Value = value; }
         public ObjectId Value { get; }
     }
 

@@ -328,6 +328,7 @@ ErrorHandler:
         Return (rslt)
         Exit Function
 ErrorHandler:
+        FileClose(nFile)
         Return (rslt)
     End Function
 

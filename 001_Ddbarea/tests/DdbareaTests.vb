@@ -115,10 +115,20 @@ Public Class DdbareaTests
     End Sub
 
     <Fact>
-    Public Sub Settings_OkReadsTheFileAgain_CancelPutsTheSettingsBack()
-        Dim afterOk, afterCancel As String(), kept, restored As AD_Type
+    Public Sub Settings_OkReadsTheFileAgain_EvenAfterAStartRowPastItsEnd_CancelPutsTheSettingsBack()
+        Dim pastEnd, afterOk, afterCancel As String(), kept, restored As AD_Type
         Ddbarea(Answers(), New FormScript().
             Act(Of AreaBundry)(Sub(f) f.cmdSetting.PerformClick()).
+            Act(Of AreaBundrySet)(
+            Sub(s)
+                s.txtStartGyo.Value = 20
+                s.OK.PerformClick()
+            End Sub).
+            Act(Of AreaBundry)(
+            Sub(f)
+                pastEnd = Rows(f)
+                f.cmdSetting.PerformClick()
+            End Sub).
             Act(Of AreaBundrySet)(
             Sub(s)
                 s.txtStartGyo.Value = 1
@@ -144,6 +154,7 @@ Public Class DdbareaTests
                 restored = Current
                 f.Cancel.PerformClick()
             End Sub))
+        Assert.Empty(pastEnd)
         Assert.Equal({"1,0,0,0", "2,1,0,0", "3,2,10,0", "4,3,10,0"}, afterOk)
         Assert.Equal({1S, 1S, 1S}, {kept.nStartGyo, kept.nStartRetsu, kept.nZdata0})
         Assert.Equal(afterOk, afterCancel)

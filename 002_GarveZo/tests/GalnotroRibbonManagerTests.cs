@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using AcadHost;
 using Autodesk.AutoCAD.Ribbon;
 using Autodesk.Windows;
@@ -14,20 +15,35 @@ namespace GarveZo.Tests
     /// (ID_Tab_home; the target tab with three adprod and three ps panels; ID_Tab_galnotro_colm,
     /// hidden; ID_Tab_galnotro_wall), loads the plug-in and runs the command lines.
     /// </summary>
-    public class GalnotroRibbonManagerTests
+    public class GalnotroRibbonManagerTests : IDisposable
     {
         const string Target = "ADPROD.RBNU_201_BEB39";
         static readonly string Base = AppDomain.CurrentDomain.BaseDirectory;
-        /// <summary>Its system.dat licenses galnotro_colm. The plug-in reads USERS5 once a session.</summary>
-        static readonly string Users = "SETVAR USERS5 " + Path.Combine(Base, "users");
+        readonly string users = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
         readonly StringWriter output = new StringWriter();
         readonly Host host;
 
         public GalnotroRibbonManagerTests()
         {
+            // The plug-in reads USERS5 once a CAD session; each test is a new session.
+            typeof(GalnotroRibbonManager).GetField("userDataDir", BindingFlags.NonPublic | BindingFlags.Static).SetValue(null, "");
             host = new Host(output);
             host.Start(Path.Combine(Base, "Galnotro.txt"));
             host.Load(typeof(GalnotroRibbonManager).Assembly);
+        }
+
+        public void Dispose()
+        {
+            if (Directory.Exists(users))
+                Directory.Delete(users, true);
+        }
+
+        /// <summary>Sets USERS5 to this test's own folder, whose system.dat licenses galnotro_colm.</summary>
+        string Users()
+        {
+            Directory.CreateDirectory(users);
+            File.WriteAllText(Path.Combine(users, "system.dat"), "galnotro_colm\n");
+            return "SETVAR USERS5 " + users;
         }
 
         void Run(params string[] lines)
@@ -56,7 +72,7 @@ namespace GarveZo.Tests
         [Fact]
         public void Initialize_BindsTheTabOnIdle_TerminateUnbindsEverything()
         {
-            Run(Users, "ReLoadGalnotroRibbonTab", "SETVAR MODEMACRO ON", "TAB " + Target);
+            Run(Users(), "ReLoadGalnotroRibbonTab", "SETVAR MODEMACRO ON", "TAB " + Target);
             Assert.Equal(Shown(true), Panels());
             host.Stop();
             Run("SETVAR WSCURRENT Galnotro", "SETVAR MODEMACRO OFF", "TAB " + Target);
@@ -86,7 +102,7 @@ namespace GarveZo.Tests
         [Fact]
         public void ReLoad_ShowsTheLicensedGalnotroTabs_RemovesTheOthers_LeavesOtherTabs()
         {
-            Run(Users, "ReLoadGalnotroRibbonTab");
+            Run(Users(), "ReLoadGalnotroRibbonTab");
             Assert.Equal(new[] { "ID_Tab_home", Target, "ID_Tab_galnotro_colm" }, Tabs.Select(t => t.Id));
             Assert.All(Tabs, t => Assert.True(t.IsVisible));
         }
@@ -94,7 +110,7 @@ namespace GarveZo.Tests
         [Fact]
         public void WorkspaceChange_PrunesTheNewTabsAndBindsTheTargetTabAgain()
         {
-            Run(Users, "ReLoadGalnotroRibbonTab", "SETVAR WSCURRENT Galnotro", "SETVAR MODEMACRO OFF", "TAB " + Target);
+            Run(Users(), "ReLoadGalnotroRibbonTab", "SETVAR WSCURRENT Galnotro", "SETVAR MODEMACRO OFF", "TAB " + Target);
             Assert.Equal(new[] { "ID_Tab_home", Target, "ID_Tab_galnotro_colm" }, Tabs.Select(t => t.Id));
             Assert.True(Tab("ID_Tab_galnotro_colm").IsVisible);
             Assert.Equal(Shown(false), Panels());

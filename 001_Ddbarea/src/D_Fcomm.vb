@@ -60,7 +60,7 @@ Module D_Fcomm
         sSprit(0) = Left(sPath, nPaSpoint)
         '   パス.拡張子を探す
         nPaEpoint = InStrRev(sPath, ".")
-        If nPaEpoint Then
+        If nPaEpoint > InStrRev(sPath, gstrSEP_DIR) Then
             sSprit(3) = Mid(sPath, nPaEpoint)
             '   パスをの区切り文字を探す
             Dim nPos As Integer = InStrRev(sPath, gstrSEP_DIR)
@@ -69,8 +69,8 @@ Module D_Fcomm
             '   パスを求める
             sSprit(1) = Mid(sPath, nPaSpoint + 1, nPos - nPaSpoint)
         Else
-            ' With no dot, everything after the colon, file name included, is returned as the
-            ' folder.
+            ' With no dot after the last \, everything after the colon, file name included, is
+            ' returned as the folder.
             sSprit(2) = gstrNULL
             sSprit(3) = gstrNULL
             sSprit(1) = Mid(sPath, nPaSpoint + 1)

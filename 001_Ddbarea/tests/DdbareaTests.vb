@@ -47,16 +47,18 @@ Public Class DdbareaTests
         Return form.lstBundryDat.Items.Cast(Of String)().Select(Function(s) String.Join(",", s.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries))).ToArray()
     End Function
 
-    <Fact>
-    Public Sub Ddbarea_ReadsTheTenAnswersAndOpensTheDialog()
+    <Theory>
+    <InlineData("C:\data\pts.csv", "C:\data\pts.csv", "")>
+    <InlineData("C:\data.v1\pts", "", "C:\data.v1\pts")>
+    Public Sub Ddbarea_ReadsTheTenAnswersAndOpensTheDialog(dataFile As String, name As String, folder As String)
         Dim seen As AD_Type
-        Ddbarea(Answers("2 1 2 1 1 5 10"), New FormScript().Act(Of AreaBundry)(
+        Ddbarea(Answers("2 1 2 1 1 5 10", dataFile), New FormScript().Act(Of AreaBundry)(
             Sub(f)
                 seen = Current
                 f.Cancel.PerformClick()
             End Sub))
         Assert.Equal({2S, 1S, 2S, 1S, 1S, 5S, 10S}, {seen.nType, seen.nClose, seen.nStartGyo, seen.nStartRetsu, seen.nZdata0, seen.nIndexKeta, seen.nDataKeta})
-        Assert.Equal({"ZATU", "C:\data\pts.csv", unit & "\"}, {seen.sLayer, seen.sDatFName, gsUnitDir})
+        Assert.Equal({"ZATU", name, folder, unit & "\"}, {seen.sLayer, seen.sDatFName, seen.sDatFPath, gsUnitDir})
     End Sub
 
     <Fact>

@@ -66,7 +66,7 @@ Friend Class AreaBundry
         CommonDialog1.FileName = sDatFName
         CommonDialog1.InitialDirectory = spath
         CommonDialog1.Filter = "境界ﾃﾞｰﾀ(*.csv)|*.csv"
-        CommonDialog1.ShowDialog()
+        If CommonDialog1.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
         sDatFName = CommonDialog1.FileName
 
         If (sDatFName <> "") Then

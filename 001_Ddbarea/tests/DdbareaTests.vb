@@ -117,6 +117,22 @@ Public Class DdbareaTests
     End Sub
 
     <Fact>
+    Public Sub Browse_CancelledKeepsTheTypedFileAndItsPoints()
+        Dim typed As String, listed As String()
+        Ddbarea(Answers(), New FormScript().
+            Act(Of AreaBundry)(Sub(f) f.cmdRefDatfile.PerformClick()).
+            CancelFileDialog().
+            Act(Of AreaBundry)(
+            Sub(f)
+                typed = f.cmbDatFname.Text
+                listed = Rows(f)
+                f.Cancel.PerformClick()
+            End Sub))
+        Assert.Equal("C:\data\pts.csv", typed)
+        Assert.Equal({"1,0,0,1", "2,10,0,2", "3,10,5,3"}, listed)
+    End Sub
+
+    <Fact>
     Public Sub Settings_OkReadsTheFileAgain_EvenAfterAStartRowPastItsEnd_CancelPutsTheSettingsBack()
         Dim pastEnd, afterOk, afterCancel As String(), kept, restored As AD_Type
         Ddbarea(Answers(), New FormScript().

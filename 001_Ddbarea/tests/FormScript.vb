@@ -26,6 +26,13 @@ Friend Class FormScript
         Return Me
     End Function
 
+    ''' <summary>Presses Cancel in the file dialog, a form that Mono nests in CommonDialog.</summary>
+    Public Function CancelFileDialog() As FormScript
+        steps.Enqueue(New KeyValuePair(Of Func(Of Form, Boolean), Action(Of Form))(
+            Function(form) form.GetType().DeclaringType Is GetType(CommonDialog), Sub(form) form.CancelButton.PerformClick()))
+        Return Me
+    End Function
+
     ''' <summary>Runs the host's command line; every step must have been taken.</summary>
     Public Sub Run(host As GrxHost.Host)
         Ticker.Start()

@@ -290,7 +290,7 @@ ErrorHandler:
             nFile = FreeFile()
             FileOpen(nFile, sFile, OpenMode.Input)
 
-            Do While Not EOF(1)
+            Do While Not EOF(nFile)
                 '開始行までの読み飛ばし
                 If nStartRow > 0 Then
                     ' Skips nStartRow - 1 lines so that the first point is read from row

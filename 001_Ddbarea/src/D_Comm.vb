@@ -222,7 +222,7 @@ ErrorHandle:
             rowData = LineInput(fileno)
             result.sLayer = Trim(rowData)
             rowData = LineInput(fileno)
-            result.sDatFPath = Trim(rowData)
+            result.sDatFName = Trim(rowData)
             FileClose(fileno)
             '####が登録されている時は取り除く
             If result.sDatFName = "####" Then
@@ -236,6 +236,7 @@ ErrorHandle:
         Exit Function
 
 ErrorHandle:
+        FileClose(fileno)
         D_AreaBundryDatLoad = False
     End Function
 
@@ -291,6 +292,7 @@ ErrorHandle:
         End If
 
 ErrorHandle:
+        FileClose(fileno)
         D_AreaBundryDefLoad = False
     End Function
 
@@ -326,6 +328,7 @@ ErrorHandle:
         PrintLine(fileno, gsBundyDatfile)
         PrintLine(fileno, ")")
         FileClose(fileno)
+        x = True
 
         D_AreaBundryDatSave = x
         Exit Function

@@ -437,7 +437,7 @@ Error_Align:
 
         '   文字列3の長さ=0の場合 iの値が0の場合 
         '   戻り値=文字列1の長さ
-        If IsNothing(i) Then
+        If i = 0 Then
             k = Len(string1)
         Else
             k = i

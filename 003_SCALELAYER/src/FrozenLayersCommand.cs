@@ -1,5 +1,4 @@
 using GrxCAD.Runtime;
-using GrxCAD.EditorInput;
 using GrxCAD.Geometry;
 using GrxCAD.DatabaseServices;
 using GrxCAD.ApplicationServices;
@@ -17,9 +16,8 @@ namespace SCALE_LAYER
         {
             ResultBuffer newRes = new ResultBuffer();
             TypedValue[] typedValue = args.AsArray();
-            bool no9 = false;
+            bool listBegun = false;
             Database db = Application.DocumentManager.MdiActiveDocument.Database;
-            Editor ed = Application.DocumentManager.MdiActiveDocument.Editor;
             using (Transaction myT = db.TransactionManager.StartTransaction())
             {
                 using (DBDictionary layoutDict = (DBDictionary)myT.GetObject(db.LayoutDictionaryId, OpenMode.ForRead))
@@ -36,8 +34,7 @@ namespace SCALE_LAYER
                             BlockTableRecord btr = (BlockTableRecord)myT.GetObject(lay.BlockTableRecordId, OpenMode.ForRead);
                             foreach (ObjectId oid in btr)
                             {
-                                DBObject obj = myT.GetObject(oid, OpenMode.ForRead);
-                                Viewport viewport = obj as Viewport;
+                                Viewport viewport = myT.GetObject(oid, OpenMode.ForRead) as Viewport;
                                 // The first argument must be a short viewport number; any other
                                 // type makes the cast throw. Every matching viewport adds its
                                 // frozen layers to one list.
@@ -48,13 +45,13 @@ namespace SCALE_LAYER
                                         if (viewport.IsLayerFrozenInViewport(lrId))
                                         {
                                             LayerTableRecord ltr = (LayerTableRecord)myT.GetObject(lrId, OpenMode.ForRead);
-                                            // no9 records whether the list has been opened, so
+                                            // listBegun records whether the list has been opened, so
                                             // ListBegin is written once, before the first name,
                                             // and ListEnd later only if a name was added.
-                                            if (!no9)
+                                            if (!listBegun)
                                             {
                                                 newRes.Add(new TypedValue((int)LispDataType.ListBegin));
-                                                no9 = true;
+                                                listBegun = true;
                                             }
                                             newRes.Add(new TypedValue((int)LispDataType.Text, ltr.Name));
                                         }
@@ -69,7 +66,7 @@ namespace SCALE_LAYER
             }
             // With nothing frozen, no list markers are written and the returned buffer stays
             // empty.
-            if (no9)
+            if (listBegun)
             {
                 newRes.Add(new TypedValue((int)LispDataType.ListEnd));
             }

@@ -282,7 +282,6 @@ namespace GarveZo
         {
             try
             {
-                List<RibbonTab> rts = new List<RibbonTab>();
                 string tabId;
 
                 if (Autodesk.AutoCAD.Ribbon.RibbonServices.RibbonPaletteSet == null)
@@ -455,14 +454,14 @@ namespace GarveZo
             int objMode = -1;
             try
             {
-                string em = (string)(Application.GetSystemVariable("MODEMACRO"));
+                string modeMacro = (string)Application.GetSystemVariable("MODEMACRO");
                 // "ON" is tested first, so a MODEMACRO containing both words counts as mode 1. Any
                 // occurrence of the letters counts, in any case. A null or failing read gives -1.
-                if (em.IndexOf("ON", StringComparison.CurrentCultureIgnoreCase) >= 0)
+                if (modeMacro.IndexOf("ON", StringComparison.CurrentCultureIgnoreCase) >= 0)
                 {
                     objMode = 1;
                 }
-                else if (em.IndexOf("OFF", StringComparison.CurrentCultureIgnoreCase) >= 0)
+                else if (modeMacro.IndexOf("OFF", StringComparison.CurrentCultureIgnoreCase) >= 0)
                 {
                     objMode = 0;
                 }

@@ -104,7 +104,7 @@ Module D_Fcomm
                 GetFileName = sPath
                 Exit Do
             End If
-        Loop While (1)
+        Loop While True
 
     End Function
 
@@ -116,8 +116,6 @@ Module D_Fcomm
     '******************************************************************************
     Public Function D_GetCurrentDirectory() As String
         Dim strDir As String
-        Dim nLen As Integer
-        strDir = Space$(gintMAX_SIZE)
 
         ' Takes gsUnitDir, drops anything from the first null character on, and makes sure it ends
         ' in a separator.
@@ -170,8 +168,6 @@ Module D_Fcomm
     '   注意事項：
     '******************************************************************************
     Public Function D_GetAppDir() As String
-        Dim sAppName As String
-
         ' Always returns an empty string.
         D_GetAppDir = gstrNULL
     End Function
@@ -188,19 +184,19 @@ Module D_Fcomm
         D_GetUnitDir = gstrNULL
     End Function
     'Doubleの文字列を返す
-    Public Function D_DoubleGet(ByVal str_Renamed As String) As Double
+    Public Function D_DoubleGet(ByVal sLine As String) As Double
         On Error GoTo L0
-        Dim nLen, ia As Short
+        Dim ia As Short
         Dim nData As Double
         D_DoubleGet = -1
 
         '   見出し語、コードへ
         nData = -1
-        ia = InStr(str_Renamed, " ")
+        ia = InStr(sLine, " ")
         If ia > 0 Then
             ' Only text before the first space is read. Val stops at the first non-numeric
             ' character, so a leading word gives 0, and a line with no space returns -1.
-            nData = Val(Left(str_Renamed, ia))
+            nData = Val(Left(sLine, ia))
         End If
         D_DoubleGet = nData
 
@@ -209,19 +205,19 @@ L0:
 
     End Function
     'INTEGERの文字列を返す
-    Public Function D_IntegerGet(ByVal str_Renamed As String) As Short
+    Public Function D_IntegerGet(ByVal sLine As String) As Short
         On Error GoTo L0
-        Dim nLen, ia, nData As Short
+        Dim ia, nData As Short
         D_IntegerGet = -1
 
         '   見出し語、コードへ
         nData = -1
-        ia = InStr(str_Renamed, " ")
+        ia = InStr(sLine, " ")
         If ia > 0 Then
             ' Val yields a Double, and storing it in a Short rounds halves to even, so "2.5 x"
             ' gives 2. A value outside the Short range raises an error that leaves the result at
             ' -1.
-            nData = Val(Left(str_Renamed, ia))
+            nData = Val(Left(sLine, ia))
         End If
         D_IntegerGet = nData
 
@@ -230,8 +226,8 @@ L0:
 
     End Function
     'Stringの文字列を返す
-    Public Function D_StringGet(ByVal str_Renamed As String) As String
-        Dim ia, nLen As Short
+    Public Function D_StringGet(ByVal sLine As String) As String
+        Dim ia As Short
         Dim strData As String
 
         '   エラー処理
@@ -243,11 +239,11 @@ L0:
         On Error GoTo Error_Align
 
         '   見出し語、コードへ
-        ia = InStr(str_Renamed, " ")
+        ia = InStr(sLine, " ")
         If ia > 0 Then
             ' The word keeps its trailing space, unlike D_StringGet2. With no space the result is
             ' an empty string.
-            strData = Left(str_Renamed, ia)
+            strData = Left(sLine, ia)
         End If
         D_StringGet = strData
 
@@ -256,8 +252,8 @@ L0:
         '   エラー処理
 Error_Align:
     End Function
-    Public Function D_StringGet2(ByVal str_Renamed As String) As String
-        Dim ia, nLen As Short
+    Public Function D_StringGet2(ByVal sLine As String) As String
+        Dim ia As Short
         Dim strData As String
 
         '   エラー処理
@@ -270,22 +266,22 @@ Error_Align:
 
         ' A leading quote lets the value hold spaces: the line "a b" c gives a b. Without a
         ' closing quote the value ends at the next space.
-        If Left(str_Renamed, 1) = gstrQUOTE Then
-            str_Renamed = Mid(str_Renamed, 2)
+        If Left(sLine, 1) = gstrQUOTE Then
+            sLine = Mid(sLine, 2)
             '   見出し語、コードへ
-            ia = InStr(str_Renamed, gstrQUOTE)
+            ia = InStr(sLine, gstrQUOTE)
             If ia > 0 Then
-                strData = Left(str_Renamed, ia - 1)
+                strData = Left(sLine, ia - 1)
             Else
-                ia = InStr(str_Renamed, " ")
+                ia = InStr(sLine, " ")
                 If ia > 0 Then
-                    strData = Left(str_Renamed, ia - 1)
+                    strData = Left(sLine, ia - 1)
                 End If
             End If
         Else
-            ia = InStr(str_Renamed, " ")
+            ia = InStr(sLine, " ")
             If ia > 0 Then
-                strData = Left(str_Renamed, ia - 1)
+                strData = Left(sLine, ia - 1)
             End If
         End If
         D_StringGet2 = strData
@@ -296,8 +292,8 @@ Error_Align:
 Error_Align:
     End Function
     'Stringの文字列を返す
-    Public Function D_StringGet3(ByVal str_Renamed As String) As String
-        Dim ia, nLen As Short
+    Public Function D_StringGet3(ByVal sLine As String) As String
+        Dim ia As Short
         Dim strData As String
 
         '   エラー処理
@@ -309,9 +305,9 @@ Error_Align:
         On Error GoTo Error_Align
 
         '   見出し語、コードへ
-        ia = InStr(str_Renamed, ";")
+        ia = InStr(sLine, ";")
         If ia > 0 Then
-            strData = Left(str_Renamed, ia - 1)
+            strData = Left(sLine, ia - 1)
             strData = Trim(strData)
         End If
         D_StringGet3 = strData
@@ -375,25 +371,25 @@ Error_Align:
 
     Public Function GetAddStr(ByVal sStr As String, ByVal nLen As Short, ByVal sAddStr As String, ByVal bFlg As Boolean) As String
 
-        Dim sTmp, sAdd_Renamed As String
+        Dim sTmp, sAdd As String
 
         ' Pads with the first character of sAddStr, on the left when bFlg is True and on the right
         ' otherwise. Strings already nLen long or longer come back unchanged, never cut. Example:
         ' "7", 3, "0", True gives "007".
         sTmp = Left(sAddStr, 1)
-        sAdd_Renamed = New String(CChar(sTmp), nLen)
+        sAdd = New String(CChar(sTmp), nLen)
         If Len(sStr) < nLen Then
             If bFlg Then
                 '           ２５５．００の時困るので
                 If Len(sStr) = nLen Then
                 Else
-                    sStr = Left(sAdd_Renamed, nLen - Len(sStr)) & sStr
+                    sStr = Left(sAdd, nLen - Len(sStr)) & sStr
                 End If
             Else
                 '           ２５５．００の時困るので
                 If Len(sStr) = nLen Then
                 Else
-                    sStr = sStr & Left(sAdd_Renamed, nLen - Len(sStr))
+                    sStr = sStr & Left(sAdd, nLen - Len(sStr))
                 End If
             End If
         End If
@@ -416,13 +412,13 @@ Error_Align:
     ''' pattern string2, so string2 is a pattern for one character, not a substring. It returns 0
     ''' when string1 is empty, Len(string1) when string2 is empty, and 0 on any error.
     ''' </summary>
-    Public Function InStrRev_Renamed(ByRef string1 As String, ByRef string2 As String, Optional ByRef i As Short = Nothing) As Short
+    Public Function InStrRevLike(ByRef string1 As String, ByRef string2 As String, Optional ByRef i As Short = Nothing) As Short
 
         '   エラー処理
         On Error GoTo L0
         Dim k As Short
 
-        InStrRev_Renamed = 0
+        InStrRevLike = 0
 
         '   文字列1の長さ=0の場合 戻り値=0
         If Len(string1) = 0 Then
@@ -431,7 +427,7 @@ Error_Align:
 
         '   文字列2の長さ=0の場合 戻り値=文字列1の長さ
         If Len(string2) = 0 Then
-            InStrRev_Renamed = Len(string1)
+            InStrRevLike = Len(string1)
             Exit Function
         End If
 
@@ -447,7 +443,7 @@ Error_Align:
         Dim j As Short
         For j = k To 0 Step -1
             If Mid(string1, j, 1) Like string2 Then
-                InStrRev_Renamed = j
+                InStrRevLike = j
                 Exit Function
             End If
         Next j

@@ -150,8 +150,8 @@ ErrorHandle:
 
         On Error GoTo ErrorHandle
 
-        If Not System.IO.Directory.Exists((gsUnitDir)) Then
-            System.IO.Directory.CreateDirectory((gsUnitDir))
+        If Not System.IO.Directory.Exists(gsUnitDir) Then
+            System.IO.Directory.CreateDirectory(gsUnitDir)
         End If
 
         ' The .tmp file has nine lines with no header or footer, unlike Ddbarea.dat.
@@ -179,7 +179,7 @@ ErrorHandle:
         FileClose(fileno)
 
         If Err.Number <> 0 Then
-            MsgBox("ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & Chr(13) & Err.Description, , "ｴﾗｰ")
+            MsgBox("ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & vbCr & Err.Description, , "ｴﾗｰ")
         End If
         D_AreaBundryTmpSave = False
     End Function
@@ -242,8 +242,6 @@ ErrorHandle:
 
     Function D_AreaBundryDefLoad(ByRef result As AD_Type) As Boolean
         Dim pfile As String
-        Dim rtn As Short
-        Dim sLayer As String
         Dim fileno As Short
 
         On Error GoTo ErrorHandle
@@ -256,22 +254,14 @@ ErrorHandle:
             ' The first line of the definition file is skipped. Seven integers follow, then the
             ' layer.
             Call LineInput(fileno)
-            rtn = D_IntegerGet(LineInput(fileno))
-            result.nType = rtn
-            rtn = D_IntegerGet(LineInput(fileno))
-            result.nClose = rtn
-            rtn = D_IntegerGet(LineInput(fileno))
-            result.nStartGyo = rtn
-            rtn = D_IntegerGet(LineInput(fileno))
-            result.nStartRetsu = rtn
-            rtn = D_IntegerGet(LineInput(fileno))
-            result.nZdata0 = rtn
-            rtn = D_IntegerGet(LineInput(fileno))
-            result.nIndexKeta = rtn
-            rtn = D_IntegerGet(LineInput(fileno))
-            result.nDataKeta = rtn
-            sLayer = D_StringGet3(LineInput(fileno))
-            result.sLayer = sLayer
+            result.nType = D_IntegerGet(LineInput(fileno))
+            result.nClose = D_IntegerGet(LineInput(fileno))
+            result.nStartGyo = D_IntegerGet(LineInput(fileno))
+            result.nStartRetsu = D_IntegerGet(LineInput(fileno))
+            result.nZdata0 = D_IntegerGet(LineInput(fileno))
+            result.nIndexKeta = D_IntegerGet(LineInput(fileno))
+            result.nDataKeta = D_IntegerGet(LineInput(fileno))
+            result.sLayer = D_StringGet3(LineInput(fileno))
             ' The tenth line is skipped, and no data path is taken from the definition file.
             Call LineInput(fileno)
             result.sDatFPath = ""
@@ -337,7 +327,7 @@ ErrorHandle:
         FileClose(fileno)
 
         If Err.Number <> 0 Then
-            MsgBox("ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & Chr(13) & Err.Description, , "ｴﾗｰ")
+            MsgBox("ｴﾗｰ番号 " & Str(Err.Number) & Err.Source & " でｴﾗｰが発生しました。" & vbCr & Err.Description, , "ｴﾗｰ")
         End If
         D_AreaBundryDatSave = x
     End Function
